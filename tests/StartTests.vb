@@ -1,20 +1,5 @@
 Public Class StartTests
 
-    ' Where frmSplash_Load unpacks the media: <ApplicationData>\VALTEFEN\FLO\Data\
-    Friend Shared ReadOnly DataDir As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VALTEFEN", "FLO", "Data")
-
-    Friend Shared Function Resource(name As String) As Byte()
-        Return CType(New Resources.ResourceManager("floSplash.Resources", GetType(frmSplash).Assembly).GetObject(name), Byte())
-    End Function
-
-    Friend Shared Sub PumpUntil(done As Func(Of Boolean))
-        Dim limit As Date = Date.Now.AddSeconds(30)
-        While Not done() AndAlso Date.Now < limit
-            Application.DoEvents()
-            Threading.Thread.Sleep(5)
-        End While
-    End Sub
-
     <Fact>
     Sub StartShowsSplashAndUnpacksMedia()
         Dim config As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
@@ -35,39 +20,30 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' Shows a new splash, so that frmSplash_Load runs, then disposes of it and its backdrop.
-    ''' </summary>
-    Private Sub ShowSplash()
-        Dim splash As New frmSplash
-        splash.Show()
-        Application.DoEvents()
-        For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
-            form.Dispose()
-        Next
-    End Sub
-
     <Fact>
     Sub LoadWritesMissingOrWrongLengthMediaAndKeepsExpectedLength()
-        Dim vid As String = IO.Path.Combine(DataDir, "vidSplash")
-        Dim img As String = IO.Path.Combine(DataDir, "imgSplash")
+        Dim vid As String = DataDir & "vidSplash"
+        Dim img As String = DataDir & "imgSplash"
 
         ' A missing folder is created and both files are written.
         If IO.Directory.Exists(DataDir) Then IO.Directory.Delete(DataDir, True)
-        ShowSplash()
+        ShowSplash(New frmSplash)
+        DisposeForms()
         Assert.Equal(Resource("vidSplash"), IO.File.ReadAllBytes(vid))
         Assert.Equal(Resource("imgSplash"), IO.File.ReadAllBytes(img))
 
         ' A file of the expected length is kept, one of another length is rewritten.
         IO.File.WriteAllBytes(vid, New Byte(3124203 - 1) {})
         IO.File.WriteAllBytes(img, New Byte(4) {})
-        ShowSplash()
+        ShowSplash(New frmSplash)
+        DisposeForms()
         Assert.Equal(New Byte(3124203 - 1) {}, IO.File.ReadAllBytes(vid))
         Assert.Equal(Resource("imgSplash"), IO.File.ReadAllBytes(img))
 
         IO.File.WriteAllBytes(vid, New Byte(4) {})
         IO.File.WriteAllBytes(img, New Byte(98986 - 1) {})
-        ShowSplash()
+        ShowSplash(New frmSplash)
+        DisposeForms()
         Assert.Equal(Resource("vidSplash"), IO.File.ReadAllBytes(vid))
         Assert.Equal(New Byte(98986 - 1) {}, IO.File.ReadAllBytes(img))
     End Sub
