@@ -5,8 +5,8 @@ REM draws and plays nothing.
 Public Class WebBrowser
     Inherits Control
 
-    Public Property ScrollBarsEnabled As Boolean = True
-    Public Property IsWebBrowserContextMenuEnabled As Boolean = True
+    Public Property ScrollBarsEnabled As Boolean
+    Public Property IsWebBrowserContextMenuEnabled As Boolean
     Public ReadOnly Property Document As PageDocument
 
     ''' <summary>
