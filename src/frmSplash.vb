@@ -105,7 +105,8 @@ Public Class frmSplash
             wbSplash.Dock = DockStyle.Fill
             wbSplash.ScrollBarsEnabled = False
             wbSplash.IsWebBrowserContextMenuEnabled = False
-            ' Loading about:blank gives the control a document for Document.Write to fill.
+            ' Loading about:blank gives the control a document. Navigation is asynchronous, so
+            ' the page is set as DocumentText below, which fills the document once it has loaded.
             wbSplash.Navigate("about:blank")
 
             REM Build webpage body
@@ -127,8 +128,8 @@ Public Class frmSplash
             wpBody &= "</div></body></html>"
 
             REM Write and assign
-            wbSplash.Document.Write(wpBody)
-            ' The browser is added only after its page is written.
+            wbSplash.DocumentText = wpBody
+            ' The browser is added only after its page is set.
             Me.Controls.Add(wbSplash)
             bwFadeIn.RunWorkerAsync()
         Catch ex As Exception
