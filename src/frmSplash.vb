@@ -174,9 +174,13 @@ Public Class frmSplash
 
     Private Sub frmSplash_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            ' Closing is not cancelled here. If the worker is already busy, RunWorkerAsync throws
-            ' and the Try swallows it.
-            bwFadeOut.RunWorkerAsync()
+            ' Closing is cancelled while the backdrop is open, so both windows fade out first; the
+            ' end of the fade-out closes the backdrop, then the splash. If the worker is already
+            ' busy, RunWorkerAsync throws and the Try swallows it.
+            If frmSplashX.Visible Then
+                e.Cancel = True
+                bwFadeOut.RunWorkerAsync()
+            End If
         Catch ex As Exception
         End Try
     End Sub
@@ -200,8 +204,9 @@ Public Class frmSplash
     End Sub
 
     Private Sub bwFadeOut_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bwFadeOut.RunWorkerCompleted
-        ' The backdrop window is closed only once the fade-out loop has finished.
+        ' The backdrop window, then the splash, are closed only once the fade-out loop has finished.
         frmSplashX.Close()
+        Me.Close()
     End Sub
 
 End Class

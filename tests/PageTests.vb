@@ -20,7 +20,7 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Sub ClosingFadesOutAndClosesBackdrop()
+    Sub ClosingFadesOutThenClosesBackdropAndSplash()
         Dim splash As New frmSplash
         Dim backdrop As Form = ShowSplash(splash)
         PumpUntil(Function() backdrop.Opacity = 1)
@@ -30,10 +30,13 @@ Public Class PageTests
         splash.Enabled = True
         backdrop.Enabled = True
         splash.Close()
-        PumpUntil(Function() Not Application.OpenForms.Cast(Of Form).Contains(backdrop))
+        Assert.Contains(splash, Application.OpenForms.Cast(Of Form))
+        PumpUntil(Function() Not Application.OpenForms.Cast(Of Form).Contains(splash))
 
         Assert.DoesNotContain(backdrop, Application.OpenForms.Cast(Of Form))
+        Assert.DoesNotContain(splash, Application.OpenForms.Cast(Of Form))
         Assert.Equal(0.0, backdrop.Opacity, 3)
+        Assert.Equal(0.0, splash.Opacity, 3)
     End Sub
 
 End Class
