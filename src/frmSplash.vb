@@ -273,7 +273,7 @@ Module sysSplash
                         frm.BackColor = Color.WhiteSmoke
 
                     REM Windows 8
-                    Case = 2
+                    Case 2
                         REM Create accent policy structure
                         Dim accent As New AccentPolicy
 
